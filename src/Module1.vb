@@ -101,6 +101,10 @@ Module Module1
             cRegKey.Close()
         Else
             ' Numbered after the count of Group values, e.g. Group1 to Group3 gives Group4.
+            ' Numbers already in use are passed over, so Group1 and Group3 also give Group4.
+            Do While cRegKey.GetValue("Group" + CStr(cUserCount + 1)) IsNot Nothing
+                cUserCount = cUserCount + 1
+            Loop
             cRegKey.SetValue("Group" + CStr(cUserCount + 1), "iArea " + iAreaAppDataCommonPath2005 + "\i_area")
             cRegKey.Close()
         End If
