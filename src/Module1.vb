@@ -13,6 +13,7 @@ Module Module1
         strKeyName = "Software\Autodesk\AutoCAD\R16.0\ACAD-201:411"
         objReg = cuKey.OpenSubKey(strKeyName)
         If objReg IsNot Nothing Then
+            objReg.Close()
             ' Clears the error left by an earlier release, so each release's result reflects only
             ' its own setup.
             Err.Clear()
@@ -24,6 +25,7 @@ Module Module1
         strKeyName = "Software\Autodesk\AutoCAD\R16.0\ACAD-204:411"
         objReg = cuKey.OpenSubKey(strKeyName)
         If objReg IsNot Nothing Then
+            objReg.Close()
             Err.Clear()
             iAreaSet(cuKey, strKeyName)
             If Err.Number <> 0 Then Console.WriteLine("手動で設定してください。") Else Console.WriteLine("TRUE")
@@ -33,6 +35,7 @@ Module Module1
         strKeyName = "Software\Autodesk\AutoCAD\R16.1\ACAD-301:411"
         objReg = cuKey.OpenSubKey(strKeyName)
         If objReg IsNot Nothing Then
+            objReg.Close()
             Err.Clear()
             iAreaSet(cuKey, strKeyName)
             If Err.Number <> 0 Then Console.WriteLine("手動で設定してください。") Else Console.WriteLine("TRUE")
@@ -42,6 +45,7 @@ Module Module1
         strKeyName = "Software\Autodesk\AutoCAD\R16.1\ACAD-304:411"
         objReg = cuKey.OpenSubKey(strKeyName)
         If objReg IsNot Nothing Then
+            objReg.Close()
             Err.Clear()
             iAreaSet(cuKey, strKeyName)
             If Err.Number <> 0 Then Console.WriteLine("手動で設定してください。") Else Console.WriteLine("TRUE")
