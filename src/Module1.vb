@@ -53,7 +53,6 @@ Module Module1
     End Sub
 
     Function iAreaSet(ByVal cUserRegKey, ByVal setupTargetStr)
-        Dim userName As String = Environment.UserName
         Dim iAreaAppDataCommonPath As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
         Dim iAreaAppDataCommonPath2005 As String = iAreaAppDataCommonPath + "\i_Area2005"
         Dim cKEY As String
@@ -88,7 +87,6 @@ Module Module1
 
         'メニューフォルダのレジストリーを開く
         Dim cRegKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(cKEY, True) 'HKCU:現在のユーザー
-        Dim cGroupNames As Object = cRegKey.GetValueNames
 
         'レジストリーのメニューグループリストを確認
         For Each cKeyValueName In cRegKey.GetValueNames
