@@ -53,62 +53,62 @@ Module Module1
     End Sub
 
     Function iAreaSet(ByVal cUserRegKey, ByVal setupTargetStr)
-        Dim iAreaAppDataCommonPath As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
-        Dim iAreaAppDataCommonPath2005 As String = iAreaAppDataCommonPath + "\i_Area2005"
-        Dim cKEY As String
+        Dim appDataPath As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
+        Dim iArea2005Path As String = appDataPath + "\i_Area2005"
+        Dim menusKey As String
 
         'CurrentProfileKeyを取得
-        Dim regPath As Microsoft.Win32.RegistryKey = cUserRegKey.OpenSubKey(setupTargetStr & "\Profiles")
+        Dim profilesRegKey As Microsoft.Win32.RegistryKey = cUserRegKey.OpenSubKey(setupTargetStr & "\Profiles")
         ' The unnamed default value of Profiles holds the current profile's name.
-        Dim currentProfileKey As String = regPath.GetValue("")
-        regPath.Close()
+        Dim currentProfileKey As String = profilesRegKey.GetValue("")
+        profilesRegKey.Close()
 
         '　AcadLocationレジストリーを開く（書き込むためTrueにする）
-        Dim Conf2Key As String = setupTargetStr & "\Profiles\" & currentProfileKey & "\General"
-        Dim Conf2RegKey As Microsoft.Win32.RegistryKey = cUserRegKey.OpenSubKey(Conf2Key, True)
-        Dim activeActiveAcDataKey As String = Conf2RegKey.GetValue("ACAD") 'AcadLocation
+        Dim generalKey As String = setupTargetStr & "\Profiles\" & currentProfileKey & "\General"
+        Dim generalRegKey As Microsoft.Win32.RegistryKey = cUserRegKey.OpenSubKey(generalKey, True)
+        Dim supportPath As String = generalRegKey.GetValue("ACAD") 'AcadLocation
         ' Skips the write when the folder is already listed, so rerunning never adds it twice.
-        If activeActiveAcDataKey Like "*" + iAreaAppDataCommonPath2005 + "*" Then 'すでに i_area2005が追加されているなら終了
-            Conf2RegKey.Close()
+        If supportPath Like "*" + iArea2005Path + "*" Then 'すでに i_area2005が追加されているなら終了
+            generalRegKey.Close()
         Else
             ' Prepends the folder so it is searched first, e.g. "C:\a;C:\b" becomes
             ' "<AppData>\i_Area2005;C:\a;C:\b".
-            activeActiveAcDataKey = iAreaAppDataCommonPath2005 + ";" + activeActiveAcDataKey ' 先頭に i_area2005を追加
-            Conf2RegKey.SetValue("ACAD", activeActiveAcDataKey) ' 書き込み
-            Conf2RegKey.Close()
+            supportPath = iArea2005Path + ";" + supportPath ' 先頭に i_area2005を追加
+            generalRegKey.SetValue("ACAD", supportPath) ' 書き込み
+            generalRegKey.Close()
         End If
 
-        cKEY = setupTargetStr & "\Profiles\" & currentProfileKey & "\Menus"
-        Dim cUserCount As Integer
-        cUserCount = 0
+        menusKey = setupTargetStr & "\Profiles\" & currentProfileKey & "\Menus"
+        Dim groupCount As Integer
+        groupCount = 0
         Dim cKeyValueName As String
-        Dim MenuNameLatter As Object
+        Dim menuNamePrefix As Object
         Dim IAREAExist As Boolean
 
         'メニューフォルダのレジストリーを開く
-        Dim cRegKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(cKEY, True) 'HKCU:現在のユーザー
+        Dim menusRegKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(menusKey, True) 'HKCU:現在のユーザー
 
         'レジストリーのメニューグループリストを確認
-        For Each cKeyValueName In cRegKey.GetValueNames
+        For Each cKeyValueName In menusRegKey.GetValueNames
             If cKeyValueName Like "Group*" Then
-                MenuNameLatter = Mid(cRegKey.GetValue(cKeyValueName), 1, 5) 'メニューグループ名の前5文字
+                menuNamePrefix = Mid(menusRegKey.GetValue(cKeyValueName), 1, 5) 'メニューグループ名の前5文字
                 ' Any group whose name starts with "iArea" counts as already registered.
-                If MenuNameLatter = "iArea" Then IAREAExist = True 'iAreaのメニューが既にあれば
-                cUserCount = cUserCount + 1
+                If menuNamePrefix = "iArea" Then IAREAExist = True 'iAreaのメニューが既にあれば
+                groupCount = groupCount + 1
             End If
         Next cKeyValueName
 
-        'cUsersが0個以上あり、/iAreaがあれば
+        'groupCountが0個以上あり、/iAreaがあれば
         If IAREAExist Then
-            cRegKey.Close()
+            menusRegKey.Close()
         Else
             ' Numbered after the count of Group values, e.g. Group1 to Group3 gives Group4.
             ' Numbers already in use are passed over, so Group1 and Group3 also give Group4.
-            Do While cRegKey.GetValue("Group" + CStr(cUserCount + 1)) IsNot Nothing
-                cUserCount = cUserCount + 1
+            Do While menusRegKey.GetValue("Group" + CStr(groupCount + 1)) IsNot Nothing
+                groupCount = groupCount + 1
             Loop
-            cRegKey.SetValue("Group" + CStr(cUserCount + 1), "iArea " + iAreaAppDataCommonPath2005 + "\i_area")
-            cRegKey.Close()
+            menusRegKey.SetValue("Group" + CStr(groupCount + 1), "iArea " + iArea2005Path + "\i_area")
+            menusRegKey.Close()
         End If
     End Function
 End Module
